@@ -299,7 +299,7 @@ Public Class frmGARRERIAInstaller
             Try
                 strConnLog = strConnLog & Now.ToString("HH:mm:ss:fff") & " Obtaining DNS information II" & Environment.NewLine
                 getDnsSuffixNew()
-                strConnLog = strConnLog & Now.ToString("HH:mm:ss:fff") & " Obtained DNS II " & String.Join("/", dnsSuffix) & Environment.NewLine
+                strConnLog = strConnLog & Now.ToString("HH:mm:ss:fff") & " Obtained DNS II " & String.Join("/", dnsNew) & Environment.NewLine
                 If nDNSNew > 0 Then
                     boolTemp = checkDNSAuthenticatedNew()
                 End If
@@ -429,7 +429,7 @@ Public Class frmGARRERIAInstaller
                 nDNS = CInt(nDNSNew)
                 For b = 0 To nDNS
                     If Not dnsNew(b) Is Nothing Then
-                        If dnsSuffix(b).ToLower.Contains(strTemp(3).ToLower.Trim) = True Then
+                        If dnsNew(b).ToLower.Contains(strTemp(3).ToLower.Trim) = True Then
                             orgName = strTemp(2)
                             Return (True)
                         End If
@@ -911,6 +911,7 @@ Public Class frmGARRERIAInstaller
 
         Catch ex As Exception
             MsgBox("Error: " & ex.Message)
+            Return
         End Try
 
         MsgBox("Download complete of " & strDestination)

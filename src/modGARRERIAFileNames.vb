@@ -75,6 +75,13 @@ Module modGARRERIAFileNames
     ''' </summary>
     Public Function isRunning(ByVal execFullName As String, ByVal boolModerator As Boolean, ByVal boolOSFTS As Boolean) As Integer
         Dim n As Integer = Process.GetProcessesByName(Path.GetFileNameWithoutExtension(execFullName)).Length
+        ' Under Mono a managed program runs in the runtime's own process, whose command line names it.
+        For Each p As Process In Process.GetProcessesByName("mono-sgen")
+            Try
+                If File.ReadAllText("/proc/" & p.Id & "/cmdline").ToLower.Contains(Path.GetFileName(execFullName).ToLower) Then n = n + 1
+            Catch ex As Exception
+            End Try
+        Next
         If n > 0 Then MsgBox(Path.GetFileName(execFullName) & " is already running.  Please use the copy that is running, or close it before running the application again.", MsgBoxStyle.Information)
         Return n
     End Function
