@@ -1,15 +1,15 @@
 Public Class frmAuthenticate
     Public authCode As String
     Private Sub btnCancel_Click(sender As Object, e As EventArgs) Handles btnCancel.Click
-        ' Hide, not Close, keeps the form alive so the caller can still read authCode. Cancel
-        ' leaves it empty.
+        ' Setting DialogResult ends the dialog and keeps the form alive, so the caller can still read
+        ' authCode; Hide would leave the owner disabled under Mono. Cancel leaves it empty.
         authCode = ""
-        Me.Hide()
+        Me.DialogResult = DialogResult.Cancel
     End Sub
 
     Private Sub btnOK_Click(sender As Object, e As EventArgs) Handles btnOK.Click
         authCode = TextBox1.Text
-        Me.Hide()
+        Me.DialogResult = DialogResult.OK
     End Sub
 
     Private Sub TextBox1_KeyUp(sender As Object, e As KeyEventArgs) Handles TextBox1.KeyUp
@@ -28,7 +28,7 @@ Public Class frmAuthenticate
     End Sub
 
     Private Sub btnRequestCode_Click(sender As Object, e As EventArgs) Handles btnRequestCode.Click
-        Me.Hide()
+        Me.DialogResult = DialogResult.Cancel
         frmGARRERIAInstaller.requestCode()
     End Sub
 End Class

@@ -1012,8 +1012,11 @@ Public Class frmGARRERIAInstaller
     End Sub
 
     Private Sub ConnectionLogToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles ConnectionLogToolStripMenuItem.Click
-        frmMessage.Label1.Text = strConnLog
-        frmMessage.ShowDialog()
+        ' Mono leaves a form that was shown and hidden before unusable as a dialog, so the log gets
+        ' a window of its own.
+        Dim frmLog As New frmMessage
+        frmLog.Label1.Text = strConnLog
+        frmLog.ShowDialog()
     End Sub
 
     Private Sub ReloadFileNamesToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles ReloadFileNamesToolStripMenuItem.Click

@@ -42,7 +42,7 @@ Partial Class frmMessage
         Me.Controls.Add(Me.Label1)
         Me.Name = "frmMessage"
         Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
-        Me.Text = "GARRERIA System Manager"
+        Me.Text = "GARRERIA"
         Me.ResumeLayout(False)
         Me.PerformLayout()
 
