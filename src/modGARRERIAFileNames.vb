@@ -151,7 +151,6 @@ Module modGARRERIAFileNames
                     Exit For
                 End Try
             End If
-            If boolStop Then Exit For
         Next
         wc.Dispose()
 
