@@ -13,6 +13,7 @@ Public Class clsClientSocket
     Private boolConnected As Boolean = False
     Private packetnumber As Integer = 0
     Private strDataReceived As String
+    Private decoder As System.Text.Decoder
     Private msgQueue As Queue
     ''' <summary>
     ''' Lock object for strDataReceived.
@@ -123,7 +124,7 @@ Public Class clsClientSocket
                     intStartPos = InStr(strDataReceived, Chr(29))
                     intEndPos = InStr(intStartPos + 1, strDataReceived, Chr(30))
                     ' InStr is 1-based and gives 0 when the marker is absent.
-                    If intStartPos >= 0 And intEndPos > intStartPos Then    '  A complete message was received
+                    If intStartPos > 0 And intEndPos > intStartPos Then    '  A complete message was received
                         strMessage = Mid(strDataReceived, intStartPos + 1, intEndPos - intStartPos - 1)
                         If intEndPos = intLen Then
                             strDataReceived = ""
@@ -276,6 +277,7 @@ TestNextAddress:
             ' VB array bounds are inclusive, so this allocates ReceiveBufferSize + 1 bytes
             ' (32769). Reads ask for only ReceiveBufferSize.
             data = New Byte(client.ReceiveBufferSize) {}
+            decoder = System.Text.Encoding.UTF8.GetDecoder()
 
             ' SendMessage exits while boolConnected is False, so the flag must be set before the
             ' login is sent.
@@ -305,8 +307,7 @@ TestNextAddress:
         If client Is Nothing Then Exit Sub
 
         Try
-            If Not client.Connected Then Exit Try
-            client.GetStream().Close()
+            If client.Connected Then client.GetStream().Close()
             client.Close()
         Catch ex As Exception
             MsgBox("Error disconnecting from server.  The error message is: " & ex.Message)
@@ -348,14 +349,18 @@ TestNextAddress:
                 Exit Sub
             End If
 
-            receivedstring = System.Text.Encoding.UTF8.GetString(data, 0, numberOfBytesRead)
+            ' The decoder keeps the bytes of a character that the read cut in two for the next read.
+            Dim chars(System.Text.Encoding.UTF8.GetMaxCharCount(numberOfBytesRead)) As Char
+            receivedstring = New String(chars, 0, decoder.GetChars(data, 0, numberOfBytesRead, chars, 0))
 
             ' A successful read marks the link alive again, even after an earlier send found it
             ' down.
             boolConnected = True
 
             ' ==== Adds to the recieved data.  Each time we get more data we append those strings.
-            strDataReceived = strDataReceived & receivedstring
+            SyncLock decoy0
+                strDataReceived = strDataReceived & receivedstring
+            End SyncLock
 
             ' ==== Queue up to receive more data after we add what we have already received to the data received string.
             client.GetStream().BeginRead(data, 0, client.ReceiveBufferSize, AddressOf ReceiveMessage, Nothing)
@@ -390,7 +395,7 @@ Loop1:
 
         ' Purpose: to initialize the variable msgQueue, used to hold incoming data.
         '
-        msgqueue = New Queue()
+        msgqueue = Queue.Synchronized(New Queue())
 
     End Sub
     ' ===== End subroutine initializeMessageQueue

@@ -339,8 +339,9 @@ Public Class frmGARRERIAInstaller
         If cmbApplications.SelectedIndex = 0 Then
             lblDescription.Text = "Select the application you want to run, then click Run Application.  Information about the applications is shown on the right."
             cmdRunApplication.Enabled = False
+        Else
+            cmdRunApplication.Enabled = True
         End If
-        cmdRunApplication.Enabled = True
         If iniFile.ContainsKey(cmbApplications.Text) Then
             Dim imgName As String
             strTemp = modGARRERIAFileNames.searchIniItem(cmbApplications.Text, "subfolder", "subfolder", iniFile, False)
@@ -638,6 +639,7 @@ Public Class frmGARRERIAInstaller
                     Catch ex As Exception
                         MsgBox("Unable to download : " & localFile & ".  If the program does not launch, please go to www.portal-two.example or www.portal-one.example", MsgBoxStyle.Information)
                         WebBrowser1.Navigate(garreriaCommon.strGARRERIAPath)
+                        Continue For
                     End Try
                     If nextFile = execFullName Then modGARRERIAFileNames.boolExeDownloaded = True
                 Next
@@ -801,7 +803,7 @@ Public Class frmGARRERIAInstaller
                     If modPwd = strTemp(1) Then
                         frmAuthenticate.authCode = StrDup(3, "q") & "TdMp"
                         boolModerator = True
-                        If strTemp(3).ToLower.Contains("homesite.example") Then boolOSFTS = True
+                        If m >= 3 AndAlso strTemp(3).ToLower.Contains("homesite.example") Then boolOSFTS = True
                         If m >= 4 Then
                             If strTemp(4) <> "" Then
                                 MessageBox.Show(strTemp(4), "GARRERIA Message", MessageBoxButtons.OK, MessageBoxIcon.Information)

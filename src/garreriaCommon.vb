@@ -93,6 +93,7 @@ Module garreriaCommon
                 maxWidth = width
             End If
         Next i
+        objGraphics.Dispose()
         cmb.Width = maxWidth + 25
 
     End Sub
@@ -153,11 +154,11 @@ Module garreriaCommon
         End If
     End Sub
     Public Sub grdCopyAll(DataGridView1 As DataGridView)
+        DataGridView1.SelectAll()
         Dim d As DataObject = DataGridView1.GetClipboardContent
         If d IsNot Nothing Then
             DataGridView1.ClipboardCopyMode = DataGridViewClipboardCopyMode.EnableAlwaysIncludeHeaderText
             Clipboard.Clear()
-            DataGridView1.SelectAll()
             Clipboard.SetDataObject(DataGridView1.GetClipboardContent())
         End If
     End Sub
@@ -170,12 +171,12 @@ Module garreriaCommon
     End Sub
     Public Function downLoadFile(strAddress As String, saveName As String, Optional proxy As Net.WebProxy = Nothing, Optional myWebProxy As IWebProxy = Nothing) As Boolean
         Dim boolOK As Boolean
-        boolOK = downLoadFileA(strAddress, saveName, proxy, myProxy)
+        boolOK = downLoadFileA(strAddress, saveName, proxy, myWebProxy)
         If Not boolOK Then
             ' Get the system default proxy based on your web.config or proxy server on your computer 
-            myProxy = Nothing
+            proxy = Nothing
             myWebProxy = WebRequest.GetSystemWebProxy
-            boolOK = downLoadFileA(strAddress, saveName, proxy, myProxy)
+            boolOK = downLoadFileA(strAddress, saveName, proxy, myWebProxy)
         End If
 
         downLoadFile = boolOK
@@ -200,6 +201,7 @@ Module garreriaCommon
             wc.Dispose()
             downLoadFileA = True
         Catch ex As Exception
+            wc.Dispose()
             downLoadFileA = False
         End Try
 
@@ -231,6 +233,7 @@ Module garreriaCommon
             wc.Dispose()
             downloadTextFileA = output
         Catch ex As Exception
+            wc.Dispose()
             downloadTextFileA = ""
         End Try
 
@@ -418,6 +421,7 @@ Module garreriaCommon
             sRet = zTxt
         ElseIf zPtr = 1 Then
             sRet = ""
+            zTxt = Mid$(zTxt, zLen + 1)
         Else
             sRet = Left$(zTxt, zPtr - 1)
             If (zPtr + zLen - 1) >= Len(zTxt) Then
@@ -757,11 +761,17 @@ Module garreriaCommon
 
     End Function
     Private Function IPWhatsMyIP(wc As WebClient) As String
-        Dim request As Net.HttpWebRequest = DirectCast(WebRequest.Create("http://icanhazip.com/"), HttpWebRequest)
-        Dim response As HttpWebResponse = DirectCast(request.GetResponse(), HttpWebResponse)
-        Dim sr As New IO.StreamReader(response.GetResponseStream)
-        Dim strIP As String = sr.ReadToEnd
-        Return strIP
+        Try
+            Dim request As Net.HttpWebRequest = DirectCast(WebRequest.Create("http://icanhazip.com/"), HttpWebRequest)
+            Using response As HttpWebResponse = DirectCast(request.GetResponse(), HttpWebResponse)
+                Using sr As New IO.StreamReader(response.GetResponseStream)
+                    Dim strIP As String = sr.ReadToEnd.Trim
+                    Return strIP
+                End Using
+            End Using
+        Catch ex As Exception
+            Return ""
+        End Try
     End Function
     Public Function getExternalIPAddress(Optional proxy As Net.WebProxy = Nothing, Optional myWebProxy As IWebProxy = Nothing) As String
         Dim strOutput As String = ""
@@ -788,6 +798,7 @@ Module garreriaCommon
             End If
         End If
         If strOutput = "" Then strOutput = getLocalIPAddress()
+        wc.Dispose()
         wc = Nothing
         Return strOutput
     End Function

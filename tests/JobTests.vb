@@ -198,6 +198,16 @@ Public Class JobTests
         Finally
             StandIns.StopClassroomApps()
         End Try
+
+        ' Site validation with both address services out of reach goes on to this computer's own address.
+        Dim unreachable As New Net.WebProxy("127.0.0.1", StandIns.FreePort())
+        Dim systemProxy As Net.IWebProxy = Net.WebRequest.DefaultWebProxy
+        Net.WebRequest.DefaultWebProxy = unreachable
+        Try
+            Assert.Equal(garreriaCommon.getLocalIPAddress(), garreriaCommon.getExternalIPAddress(unreachable))
+        Finally
+            Net.WebRequest.DefaultWebProxy = systemProxy
+        End Try
     End Sub
 
     <Fact>
