@@ -33,9 +33,9 @@ Partial Class frmGARRERIAInstaller
         Me.UserTipsToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.TipsForTheIxveVikToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.GARRERIAHomePageToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
-        Me.OptionsToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+        Me.ModeratorsToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.DownloadConfigurationInformationToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
-        Me.chkIEProxy = New System.Windows.Forms.ToolStripMenuItem()
+        Me.OptionsToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.UseIEProxyToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.ToolStripSeparator1 = New System.Windows.Forms.ToolStripSeparator()
         Me.DisableAutomaticBrowsingToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
@@ -139,7 +139,7 @@ Partial Class frmGARRERIAInstaller
         '
         'MenuStrip1
         '
-        Me.MenuStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.UserTipsToolStripMenuItem, Me.OptionsToolStripMenuItem, Me.chkIEProxy, Me.HelpToolStripMenuItem})
+        Me.MenuStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.UserTipsToolStripMenuItem, Me.ModeratorsToolStripMenuItem, Me.OptionsToolStripMenuItem, Me.HelpToolStripMenuItem})
         Me.MenuStrip1.Location = New System.Drawing.Point(0, 0)
         Me.MenuStrip1.Name = "MenuStrip1"
         Me.MenuStrip1.Size = New System.Drawing.Size(1033, 24)
@@ -166,12 +166,12 @@ Partial Class frmGARRERIAInstaller
         Me.GARRERIAHomePageToolStripMenuItem.Size = New System.Drawing.Size(245, 22)
         Me.GARRERIAHomePageToolStripMenuItem.Text = "&System Manager Home Page"
         '
-        'OptionsToolStripMenuItem
+        'ModeratorsToolStripMenuItem
         '
-        Me.OptionsToolStripMenuItem.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.DownloadConfigurationInformationToolStripMenuItem})
-        Me.OptionsToolStripMenuItem.Name = "OptionsToolStripMenuItem"
-        Me.OptionsToolStripMenuItem.Size = New System.Drawing.Size(80, 20)
-        Me.OptionsToolStripMenuItem.Text = "&Moderators"
+        Me.ModeratorsToolStripMenuItem.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.DownloadConfigurationInformationToolStripMenuItem})
+        Me.ModeratorsToolStripMenuItem.Name = "ModeratorsToolStripMenuItem"
+        Me.ModeratorsToolStripMenuItem.Size = New System.Drawing.Size(80, 20)
+        Me.ModeratorsToolStripMenuItem.Text = "&Moderators"
         '
         'DownloadConfigurationInformationToolStripMenuItem
         '
@@ -179,13 +179,13 @@ Partial Class frmGARRERIAInstaller
         Me.DownloadConfigurationInformationToolStripMenuItem.Size = New System.Drawing.Size(330, 22)
         Me.DownloadConfigurationInformationToolStripMenuItem.Text = "&Download Moderator Configuration Information"
         '
-        'chkIEProxy
+        'OptionsToolStripMenuItem
         '
-        Me.chkIEProxy.CheckOnClick = True
-        Me.chkIEProxy.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.UseIEProxyToolStripMenuItem, Me.ToolStripSeparator1, Me.DisableAutomaticBrowsingToolStripMenuItem, Me.ToolStripSeparator2, Me.TestDownloadToolStripMenuItem, Me.TestDownloadWithProxyToolStripMenuItem, Me.TestDownloadWithUserProxyToolStripMenuItem, Me.ToolStripSeparator5, Me.ReloadFileNamesToolStripMenuItem})
-        Me.chkIEProxy.Name = "chkIEProxy"
-        Me.chkIEProxy.Size = New System.Drawing.Size(61, 20)
-        Me.chkIEProxy.Text = "&Options"
+        Me.OptionsToolStripMenuItem.CheckOnClick = True
+        Me.OptionsToolStripMenuItem.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.UseIEProxyToolStripMenuItem, Me.ToolStripSeparator1, Me.DisableAutomaticBrowsingToolStripMenuItem, Me.ToolStripSeparator2, Me.TestDownloadToolStripMenuItem, Me.TestDownloadWithProxyToolStripMenuItem, Me.TestDownloadWithUserProxyToolStripMenuItem, Me.ToolStripSeparator5, Me.ReloadFileNamesToolStripMenuItem})
+        Me.OptionsToolStripMenuItem.Name = "OptionsToolStripMenuItem"
+        Me.OptionsToolStripMenuItem.Size = New System.Drawing.Size(61, 20)
+        Me.OptionsToolStripMenuItem.Text = "&Options"
         '
         'UseIEProxyToolStripMenuItem
         '
@@ -558,13 +558,13 @@ Partial Class frmGARRERIAInstaller
     Friend WithEvents WebBrowser1 As System.Windows.Forms.WebBrowser
     Friend WithEvents HelpToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents AboutToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents OptionsToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ModeratorsToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents DownloadConfigurationInformationToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents TipsForTheIxveVikToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents GARRERIAHomePageToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents SupportRequestToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents Panel1 As System.Windows.Forms.Panel
-    Friend WithEvents chkIEProxy As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents OptionsToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents DisableAutomaticBrowsingToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents btnStop As System.Windows.Forms.Button
     Friend WithEvents RequestStudentPasswordToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
