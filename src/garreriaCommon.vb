@@ -79,13 +79,13 @@ Module garreriaCommon
     Public Sub autoSizeComboBox(ByVal cmb As ComboBox)
         If cmb Is Nothing Then Exit Sub
         If cmb.Items.Count = 0 Then Exit Sub
-        Dim strWidth As Integer
+        Dim itemCount As Integer
         Dim maxWidth As Integer
         Dim width As Integer
-        strWidth = cmb.Items.Count
+        itemCount = cmb.Items.Count
         maxWidth = 0
         Dim objGraphics As Graphics = cmb.CreateGraphics()
-        For i As Integer = 0 To strWidth - 1
+        For i As Integer = 0 To itemCount - 1
             width =
                 CType(objGraphics.MeasureString(CStr(cmb.Items(i)), cmb.Font).Width,
                       Integer)
@@ -112,24 +112,24 @@ Module garreriaCommon
         Dim direction(lenLong, lenLong) As Integer
         If len1 > len2 Then
             For i = 0 To len1 - 1
-                shortString(i) = str1.Chars(i)
+                longString(i) = str1.Chars(i)
             Next
             For i = 0 To len2 - 1
-                longString(i) = str2.Chars(i)
+                shortString(i) = str2.Chars(i)
             Next
         Else
 
             For i = 0 To len2 - 1
-                shortString(i) = str2.Chars(i)
+                longString(i) = str2.Chars(i)
             Next
             For i = 0 To len1 - 1
-                longString(i) = str1.Chars(i)
+                shortString(i) = str1.Chars(i)
             Next
         End If
 
         For i = 1 To lenLong
             For j = 1 To lenShort
-                If shortString(i - 1) = longString(j - 1) Then
+                If longString(i - 1) = shortString(j - 1) Then
                     length(i, j) = length(i - 1, j - 1) + 1
                     direction(i, j) = 1 'Go Diagonal
                 Else
@@ -515,9 +515,9 @@ Module garreriaCommon
         getDarkColor = Color.FromArgb(intRed, intGreen, intBlue)
     End Function
     Public Function getComplementaryColor(clr As Color) As Color
-        Dim r As Byte = CByte(clr.R)
-        Dim g As Byte = CByte(clr.G)
-        Dim b As Byte = CByte(clr.B)
+        Dim r As Byte = clr.R
+        Dim g As Byte = clr.G
+        Dim b As Byte = clr.B
         getComplementaryColor = Color.FromArgb(255 - r, 255 - g, 255 - b)
     End Function
 
