@@ -1,16 +1,5 @@
-Imports Microsoft.VisualBasic.FileIO
 Imports System.IO
-Imports System.Drawing.Imaging
-Imports System.Drawing
-Imports System.IO.Compression
-Imports Microsoft.Win32
 Imports System.Net
-Imports System.Net.Sockets
-Imports System.Timers
-Imports System.Drawing.Drawing2D
-Imports System.Drawing.Imaging.ImageAttributes
-Imports System.Security.AccessControl
-Imports System.Diagnostics
 
 Public Class frmGARRERIAInstaller
     Dim boolModerator As Boolean = False
@@ -566,13 +555,11 @@ Public Class frmGARRERIAInstaller
     End Function
 
     Private Sub runApplicationFTP()
-        Dim mi As Integer
         If checkStudentCode() = False Then Return
 
         Dim msg As String
         Dim i As Integer
         Dim aList As ArrayList
-        Dim execFile As String
         Dim subFolder As String = ""
         Dim execFullName As String = ""
         Dim aList2 As ArrayList = New ArrayList
@@ -590,8 +577,7 @@ Public Class frmGARRERIAInstaller
                 execFullName = modGARRERIAFileNames.grabIniElement(msg)
                 aList2.Add(execFullName)
 
-                mi = isRunning(execFullName, boolModerator, boolOSFTS)
-                If mi <> 0 Then
+                If isRunning(execFullName, boolModerator, boolOSFTS) <> 0 Then
 
                     Return
 
@@ -646,9 +632,8 @@ Public Class frmGARRERIAInstaller
 
                 lblStatus.Text = "Executing application.."
                 If modGARRERIAFileNames.boolExeDownloaded = True Then
-                    execFile = frmAuthenticate.authCode
                     Try
-                        System.Diagnostics.Process.Start(strTempPath & "\" & IO.Path.GetFileName(execFullName), execFile)
+                        System.Diagnostics.Process.Start(strTempPath & "\" & IO.Path.GetFileName(execFullName), frmAuthenticate.authCode)
                     Catch ew As System.Net.WebException
                         MsgBox("Unable to run the application.  Please try again, or go to www.portal-two.example or www.portal-one.example", MsgBoxStyle.Information)
                         WebBrowser1.Navigate(garreriaCommon.strGARRERIAPath)
