@@ -18,7 +18,7 @@ Public Class clsClientSocket
     ''' <summary>
     ''' Lock object for strDataReceived.
     ''' </summary>
-    Private decoy0 As Object = New Object()
+    Private dataReceivedLock As Object = New Object()
     Public boolVTSocket As Boolean = False             ' This is set so the code knows where errors are coming from
 
     Public Function getConnectedState() As Boolean
@@ -104,8 +104,8 @@ Public Class clsClientSocket
 
     ''' <summary>
     ''' Pulls the first complete frame out of the buffer, or returns "" if there is none. Text
-    ''' before the Chr(29) start marker is dropped along with the frame. For example, with Chr(29)
-    ''' &amp; "ab" &amp; Chr(30) &amp; "cd": start 1, end 4, result "ab", and "cd" stays buffered.
+    ''' before the messageStart marker is dropped along with the frame. For example, with messageStart
+    ''' &amp; "ab" &amp; messageEnd &amp; "cd": start 1, end 4, result "ab", and "cd" stays buffered.
     ''' </summary>
     Private Function completeMessage() As String
 
@@ -116,13 +116,13 @@ Public Class clsClientSocket
 
         ' The buffer is shared with the read callback, so the search and the trim must run under
         ' the same lock.
-        SyncLock decoy0
+        SyncLock dataReceivedLock
 
             If strDataReceived IsNot Nothing Then
                 intLen = Len(strDataReceived)
                 If intLen > 0 Then
-                    intStartPos = InStr(strDataReceived, Chr(29))
-                    intEndPos = InStr(intStartPos + 1, strDataReceived, Chr(30))
+                    intStartPos = InStr(strDataReceived, messageStart)
+                    intEndPos = InStr(intStartPos + 1, strDataReceived, messageEnd)
                     ' InStr is 1-based and gives 0 when the marker is absent.
                     If intStartPos > 0 And intEndPos > intStartPos Then    '  A complete message was received
                         strMessage = Mid(strDataReceived, intStartPos + 1, intEndPos - intStartPos - 1)
@@ -231,9 +231,9 @@ TestNextAddress:
 
         ' ===== Start bundle together the message to send
         cleartext = _
-            Chr(29) & strHeader & Chr(28) & _
-            CStr(packetnumber) & Chr(28) & _
-            strMessage & Chr(28) & Chr(30)
+            messageStart & strHeader & messageDelimiter & _
+            CStr(packetnumber) & messageDelimiter & _
+            strMessage & messageDelimiter & messageEnd
 
         Try
 
@@ -358,7 +358,7 @@ TestNextAddress:
             boolConnected = True
 
             ' ==== Adds to the recieved data.  Each time we get more data we append those strings.
-            SyncLock decoy0
+            SyncLock dataReceivedLock
                 strDataReceived = strDataReceived & receivedstring
             End SyncLock
 
@@ -395,7 +395,7 @@ Loop1:
 
         ' Purpose: to initialize the variable msgQueue, used to hold incoming data.
         '
-        msgqueue = Queue.Synchronized(New Queue())
+        msgQueue = Queue.Synchronized(New Queue())
 
     End Sub
     ' ===== End subroutine initializeMessageQueue

@@ -717,7 +717,7 @@ Public Class frmGARRERIAInstaller
         Label1.Tag = Label1.Text
         Label1.BackColor = Color.DarkSlateGray
 
-        sendMessageToRTServer(authCode & Chr(28) & " ", "sm_moderator")
+        sendMessageToRTServer(authCode & messageDelimiter & " ", "sm_moderator")
     End Sub
     Public Sub sendMessageToRTServer(ByVal msg As String, ByVal header As String)
         Try
